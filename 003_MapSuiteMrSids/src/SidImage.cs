@@ -1,0 +1,214 @@
+using System;
+using System.Drawing;
+using System.Drawing.Imaging;
+using Microsoft.VisualC;
+using MapSuiteMrSids;
+
+namespace MapSuiteMrSids
+{
+	public partial class SidImage : IDisposable {
+		/// <summary>
+		/// Colour space the viewer filter is fed; an image in any other space gets a converting
+		/// stage first.
+		/// </summary>
+		private const LTIColorSpace ViewerColorSpace = (LTIColorSpace)769;
+
+		private unsafe LizardTech.LTIImageStage* m_SidFile;
+
+		public unsafe SidImage() {
+			m_SidFile = null;
+		}
+
+		#region methods
+
+		public Bitmap GetBitmap(int cx, int cy, int width, int height) {
+			return GetBitmap(cx, cy, width, height, 1);
+		}
+
+		public Bitmap SaveBitmap(string filename, int cx, int cy, int width, int height) {
+			Bitmap value = GetBitmap(cx, cy, width, height, 1);
+			if (value != null) {
+				value.Save(filename, ImageFormat.Bmp);
+			}
+
+			return value;
+		}
+
+		public Bitmap GetScaledBitmap(int cx, int cy, int width, int height, int destWidth, int destHeight) {
+			int width2;
+			int height2;
+			Bitmap value;
+
+			// Any zero size returns null; this also keeps the ratios below finite.
+			if (width != 0 && height != 0 && destWidth != 0 && destHeight != 0) {
+				if (width >= destWidth) {
+					width2 = width;
+				} else {
+					width2 = destWidth;
+				}
+
+				if (height >= destHeight) {
+					height2 = height;
+				} else {
+					height2 = destHeight;
+				}
+
+				int num;
+				int num2;
+				// Caps the reference size at 500 per side. Width 2000 with destWidth 300 gives
+				// 500/2000 = 0.25, which is level -2.
+				if (width2 >= 500) {
+					num = 500;
+				} else {
+					num = width2;
+				}
+				Size destSize;
+				int num3;
+				if (height2 >= 500) {
+					num2 = 500;
+				} else {
+					num2 = height2;
+				}
+
+				double width3 = width;
+				double num4 = (double)num / width3;
+				double height3 = height;
+				double num5 = (double)num2 / height3;
+				double num6;
+				if (num4 > num5) {
+					num6 = num4;
+				} else {
+					num6 = num5;
+				}
+				num3 = GetLevel(num6);
+				// The upscaling path is used only when both target sides exceed twice the source.
+				if (destWidth * 0.5 > width3 && destHeight * 0.5 > height3) {
+					value = GetScaledUpBitmap(cx, cy, width, height, destWidth, destHeight, num3);
+				} else {
+					value = GetBitmap(cx, cy, width, height, num3);
+					if (value != null) {
+						destSize = new Size(destWidth, destHeight);
+						Bitmap value2 = new Bitmap(value, destSize);
+						((IDisposable)value).Dispose();
+						return value2;
+					}
+				}
+				return value;
+			}
+
+			return null;
+		}
+
+		public Bitmap SaveScaledBitmap(string filename, int cx, int cy, int width, int height, int destWidth, int destHeight) {
+			Bitmap value = GetScaledBitmap(cx, cy, width, height, destWidth, destHeight);
+			if (value != null) {
+				value.Save(filename, ImageFormat.Bmp);
+			}
+			return value;
+		}
+
+		public bool SetPassword(string pwd) {
+			return false;
+		}
+		public int GetMaxLevel() {
+
+			return 0;
+		}
+		public bool GetXResolution(ref double XResolution) {
+			return false;
+		}
+		public bool GetYResolution(ref double YResolution) {
+			return false;
+		}
+		public bool GetXU(ref double XU) {
+			return false;
+		}
+		public bool GetYU(ref double YU) {
+			return false;
+		}
+		public bool GetXRotate(ref double xRotation) {
+			return false;
+		}
+		public bool GetYRotate(ref double yRotation) {
+			return false;
+		}
+
+		public bool IsLocked() {
+			return false;
+		}
+
+		/// <summary>
+		/// Each stage takes the previous one as input, and m_SidFile ends on the outermost, so
+		/// reads pass through the whole chain.
+		/// </summary>
+		private unsafe void PrepareSidObject() {
+			LizardTech.LTIViewerImageFilter* ptr2;
+			LizardTech.LTIMultiResFilter* ptr3;
+
+			if (NativeSdk.GetColorSpace((LizardTech.LTIImage*)this.m_SidFile) != ViewerColorSpace) {
+				LizardTech.LTIColorTransformer* ptr = NativeSdk.CreateColorTransformer();
+				NativeSdk.SetColorTransformerInput(ptr, this.m_SidFile, ViewerColorSpace, 3);
+				this.m_SidFile = (LizardTech.LTIImageStage*)ptr;
+			}
+			ptr3 = NativeSdk.CreateMultiResFilter();
+			NativeSdk.SetMultiResFilterInput(ptr3, this.m_SidFile);
+			this.m_SidFile = (LizardTech.LTIImageStage*)ptr3;
+			ptr2 = NativeSdk.CreateViewerImageFilter();
+			NativeSdk.SetViewerImageFilterInput(ptr2, this.m_SidFile, true, true);
+			this.m_SidFile = (LizardTech.LTIImageStage*)ptr2;
+		}
+
+		private double GetScale(int level) {
+			return Math.Pow(2.0, (double)level);
+		}
+
+		/// <summary>
+		/// Picks the nearest power of two: 0.3 gives log2 of -1.74, which rounds to -2.
+		/// </summary>
+		private int GetLevel(double scale) {
+			double num = Math.Log10(scale);
+			double d = Math.Log10(2.0);
+			int result = (int)Math.Round(num / d);
+			return result;
+		}
+
+		/// <summary>
+		/// Quality 1 is a box weight; quality 2 is a cubic B-spline, 4/6 at 0, 1/6 at 1 and zero
+		/// from 2; other values give 0.
+		/// </summary>
+		private float GetWeight(float value, int drawingQuality) {
+			if (drawingQuality == 1) {
+				if (Math.Abs((double)value) <= 0.5) {
+					return 1f;
+				} else {
+					return 0f;
+				}
+			} else if (drawingQuality == 2) {
+				float num4 = (float)Math.Abs((double)value);
+				if (num4 < 1f) {
+					double num2 = (double)num4;
+					return (float)((((double)num4 * 3.0 - 6.0) * (num2 * num2) + 4.0) / 6.0);
+				} else if (num4 < 2f) {
+					double num3 = 2.0 - (double)num4;
+					return (float)(num3 * num3 * num3 / 6.0);
+				} else return 0f;
+			}
+
+			return 0f;
+		}
+
+		private bool TestLoad() {
+			return true;
+		}
+		#endregion
+
+		#region IDisposable members
+		public void Dispose() {
+			Dispose(true);
+			GC.SuppressFinalize(this);
+		}
+		#endregion
+
+	}
+
+}
