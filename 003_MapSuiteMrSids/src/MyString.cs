@@ -8,6 +8,13 @@ namespace MapSuiteMrSids
 		private unsafe sbyte* pAStr;
 
 		/// <summary>
+		/// Copies the string into ANSI chars in native memory, which Dispose frees.
+		/// </summary>
+		public unsafe MyString(string value) {
+			pAStr = (sbyte*)System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value);
+		}
+
+		/// <summary>
 		/// Returns the native pointer itself, which is no longer valid after Dispose.
 		/// </summary>
 		public unsafe sbyte* GetAnsiCharArray() {

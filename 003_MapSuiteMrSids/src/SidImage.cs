@@ -21,12 +21,100 @@ namespace MapSuiteMrSids
 
 		#region methods
 
+		/// <summary>
+		/// Opens the image file; false when it can't be opened.
+		/// </summary>
+		public unsafe bool Load(string filename) {
+			using (MyString name = new MyString(filename)) {
+				LizardTech.LTIImageStage* reader = NativeSdk.CreateImageReader(name.GetAnsiCharArray());
+				if (reader == null) {
+					return false;
+				}
+				m_SidFile = reader;
+			}
+			PrepareSidObject();
+			return true;
+		}
+
+		/// <summary>
+		/// The region of width x height full-resolution pixels centred on (cx, cy), read at
+		/// magnification GetScale(level); null when no image is loaded or the region does not lie
+		/// within the image.
+		/// </summary>
+		public unsafe Bitmap GetBitmap(int cx, int cy, int width, int height, int level) {
+			if (m_SidFile == null) {
+				return null;
+			}
+			double scale = GetScale(level);
+			int destWidth = (int)(width * scale);
+			int destHeight = (int)(height * scale);
+			byte[] pixels = new byte[destWidth * destHeight * 3];
+			fixed (byte* read = pixels) {
+				if (!NativeSdk.ReadRegion(m_SidFile, cx - width / 2, cy - height / 2, width, height, scale, read)) {
+					return null;
+				}
+			}
+			Bitmap value = new Bitmap(destWidth, destHeight, PixelFormat.Format24bppRgb);
+			BitmapData data = value.LockBits(new Rectangle(0, 0, destWidth, destHeight), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb);
+			byte* row = (byte*)data.Scan0;
+			for (int y = 0; y < destHeight; y++, row += data.Stride) {
+				for (int x = 0; x < destWidth; x++) {
+					// The bitmap holds blue, green, red; the SDK reads red, green, blue.
+					int i = (y * destWidth + x) * 3;
+					row[x * 3] = pixels[i + 2];
+					row[x * 3 + 1] = pixels[i + 1];
+					row[x * 3 + 2] = pixels[i];
+				}
+			}
+			value.UnlockBits(data);
+			return value;
+		}
+
+		/// <summary>
+		/// Reads the region at level and resamples it to destWidth x destHeight, each pixel the
+		/// cubic B-spline weighted mean of the read pixels around it.
+		/// </summary>
+		private unsafe Bitmap GetScaledUpBitmap(int cx, int cy, int width, int height, int destWidth, int destHeight, int level) {
+			Bitmap source = GetBitmap(cx, cy, width, height, level);
+			if (source == null) {
+				return null;
+			}
+			Bitmap value = new Bitmap(destWidth, destHeight, PixelFormat.Format24bppRgb);
+			BitmapData read = source.LockBits(new Rectangle(0, 0, source.Width, source.Height), ImageLockMode.ReadOnly, PixelFormat.Format24bppRgb);
+			BitmapData data = value.LockBits(new Rectangle(0, 0, destWidth, destHeight), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb);
+			for (int y = 0; y < destHeight; y++) {
+				float sy = (y + 0.5f) * source.Height / destHeight - 0.5f;
+				for (int x = 0; x < destWidth; x++) {
+					float sx = (x + 0.5f) * source.Width / destWidth - 0.5f;
+					float blue = 0f, green = 0f, red = 0f, total = 0f;
+					for (int j = (int)Math.Floor(sy) - 1; j <= (int)Math.Floor(sy) + 2; j++) {
+						for (int i = (int)Math.Floor(sx) - 1; i <= (int)Math.Floor(sx) + 2; i++) {
+							float weight = GetWeight(sx - i, 2) * GetWeight(sy - j, 2);
+							byte* pixel = (byte*)read.Scan0 + Math.Min(Math.Max(j, 0), source.Height - 1) * read.Stride + Math.Min(Math.Max(i, 0), source.Width - 1) * 3;
+							blue += weight * pixel[0];
+							green += weight * pixel[1];
+							red += weight * pixel[2];
+							total += weight;
+						}
+					}
+					byte* target = (byte*)data.Scan0 + y * data.Stride + x * 3;
+					target[0] = (byte)Math.Round(blue / total);
+					target[1] = (byte)Math.Round(green / total);
+					target[2] = (byte)Math.Round(red / total);
+				}
+			}
+			source.UnlockBits(read);
+			value.UnlockBits(data);
+			source.Dispose();
+			return value;
+		}
+
 		public Bitmap GetBitmap(int cx, int cy, int width, int height) {
-			return GetBitmap(cx, cy, width, height, 1);
+			return GetBitmap(cx, cy, width, height, 0);
 		}
 
 		public Bitmap SaveBitmap(string filename, int cx, int cy, int width, int height) {
-			Bitmap value = GetBitmap(cx, cy, width, height, 1);
+			Bitmap value = GetBitmap(cx, cy, width, height, 0);
 			if (value != null) {
 				value.Save(filename, ImageFormat.Bmp);
 			}
@@ -206,6 +294,16 @@ namespace MapSuiteMrSids
 		public void Dispose() {
 			Dispose(true);
 			GC.SuppressFinalize(this);
+		}
+
+		/// <summary>
+		/// Deletes the chain of stages, once.
+		/// </summary>
+		protected virtual unsafe void Dispose(bool disposing) {
+			if (m_SidFile != null) {
+				NativeSdk.Delete(m_SidFile);
+				m_SidFile = null;
+			}
 		}
 		#endregion
 
