@@ -1,6 +1,7 @@
 // Example of SidImage: loads an image and saves the region of width x height pixels centred on
-// (cx, cy) at full resolution, downscaled to a quarter and upscaled four times.
-// Usage: SidImageExample.exe <image> <output folder> <cx> <cy> <width> <height>
+// (cx, cy) at full resolution, downscaled to a quarter and upscaled four times, after printing its
+// levels and georeference and unlocking it with the password when it is locked.
+// Usage: SidImageExample.exe <image> <output folder> <cx> <cy> <width> <height> [password]
 using System;
 using System.IO;
 using MapSuiteMrSids;
@@ -15,6 +16,22 @@ static class Program
             if (!image.Load(args[0]))
             {
                 Console.WriteLine("Can't open " + args[0]);
+                return;
+            }
+            Console.WriteLine("Levels: " + image.GetMaxLevel());
+            double xResolution = 0, yResolution = 0, xu = 0, yu = 0, xRotation = 0, yRotation = 0;
+            if (image.GetXResolution(ref xResolution) && image.GetYResolution(ref yResolution) && image.GetXU(ref xu) && image.GetYU(ref yu)
+                && image.GetXRotate(ref xRotation) && image.GetYRotate(ref yRotation))
+            {
+                Console.WriteLine("Georeference: resolution {0} x {1}, upper left ({2}, {3}), rotation {4}, {5}", xResolution, yResolution, xu, yu, xRotation, yRotation);
+            }
+            else
+            {
+                Console.WriteLine("Georeference: none");
+            }
+            if (image.IsLocked() && !(args.Length > 6 && image.SetPassword(args[6])))
+            {
+                Console.WriteLine("The image is locked: give its password");
                 return;
             }
             Directory.CreateDirectory(args[1]);

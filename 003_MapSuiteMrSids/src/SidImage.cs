@@ -195,34 +195,57 @@ namespace MapSuiteMrSids
 			return value;
 		}
 
-		public bool SetPassword(string pwd) {
-			return false;
+		/// <summary>
+		/// Unlocks the image; returns whether it is unlocked.
+		/// </summary>
+		public unsafe bool SetPassword(string pwd) {
+			if (m_SidFile == null) {
+				return false;
+			}
+			using (MyString password = new MyString(pwd)) {
+				return NativeSdk.SetPassword((LizardTech.LTIImage*)m_SidFile, password.GetAnsiCharArray());
+			}
 		}
-		public int GetMaxLevel() {
-
-			return 0;
+		public unsafe int GetMaxLevel() {
+			if (m_SidFile == null) {
+				return 0;
+			}
+			return NativeSdk.GetNumLevels((LizardTech.LTIImage*)m_SidFile);
 		}
 		public bool GetXResolution(ref double XResolution) {
-			return false;
+			return GetGeoCoord(0, ref XResolution);
 		}
 		public bool GetYResolution(ref double YResolution) {
-			return false;
+			return GetGeoCoord(3, ref YResolution);
 		}
 		public bool GetXU(ref double XU) {
-			return false;
+			return GetGeoCoord(4, ref XU);
 		}
 		public bool GetYU(ref double YU) {
-			return false;
+			return GetGeoCoord(5, ref YU);
 		}
 		public bool GetXRotate(ref double xRotation) {
-			return false;
+			return GetGeoCoord(2, ref xRotation);
 		}
 		public bool GetYRotate(ref double yRotation) {
-			return false;
+			return GetGeoCoord(1, ref yRotation);
 		}
 
-		public bool IsLocked() {
-			return false;
+		public unsafe bool IsLocked() {
+			return m_SidFile != null && NativeSdk.IsLocked((LizardTech.LTIImage*)m_SidFile);
+		}
+
+		/// <summary>
+		/// Sets value to one of the georeference's six values, in world file order: x resolution,
+		/// y rotation, x rotation, y resolution, upper-left x and y; false when the image has none.
+		/// </summary>
+		private unsafe bool GetGeoCoord(int index, ref double value) {
+			double* coord = stackalloc double[6];
+			if (m_SidFile == null || !NativeSdk.GetGeoCoord((LizardTech.LTIImage*)m_SidFile, coord)) {
+				return false;
+			}
+			value = coord[index];
+			return true;
 		}
 
 		/// <summary>

@@ -123,4 +123,52 @@ public class SidImageTests
             Assert.Null(image.GetBitmap(10, 10, 4, 4));
         }
     }
+
+    [Fact]
+    public void MaxLevelIsHowOftenTheImageHalves()
+    {
+        using (SidImage image = new SidImage())
+        {
+            Assert.Equal(0, image.GetMaxLevel());
+            Assert.True(image.Load(NewImage(200, 100)));
+            Assert.Equal(6, image.GetMaxLevel());
+        }
+    }
+
+    [Fact]
+    public void GeoreferenceComesFromTheWorldFile()
+    {
+        string path = NewImage(20, 20);
+        double value = -1;
+        using (SidImage image = Open(path))
+        {
+            Assert.False(image.GetXResolution(ref value));
+            Assert.Equal(-1, value);
+        }
+        File.WriteAllLines(Path.ChangeExtension(path, ".sdw"), new[] { "2.5", "0.1", "0.2", "-2.5", "1000.5", "2000.5" });
+        double xResolution = 0, yRotation = 0, xRotation = 0, yResolution = 0, xu = 0, yu = 0;
+        using (SidImage image = Open(path))
+        {
+            Assert.True(image.GetXResolution(ref xResolution) && image.GetYRotate(ref yRotation) && image.GetXRotate(ref xRotation)
+                && image.GetYResolution(ref yResolution) && image.GetXU(ref xu) && image.GetYU(ref yu));
+        }
+        Assert.Equal(new[] { 2.5, 0.1, 0.2, -2.5, 1000.5, 2000.5 }, new[] { xResolution, yRotation, xRotation, yResolution, xu, yu });
+    }
+
+    [Fact]
+    public void LockedImageReadsOnlyOnceUnlocked()
+    {
+        string path = NewImage(20, 20);
+        File.WriteAllText(Path.ChangeExtension(path, ".pwd"), "secret\n");
+        using (SidImage image = Open(path))
+        {
+            Assert.True(image.IsLocked());
+            Assert.Null(image.GetBitmap(10, 10, 4, 4));
+            Assert.False(image.SetPassword("wrong"));
+            Assert.True(image.IsLocked());
+            Assert.True(image.SetPassword("secret"));
+            Assert.False(image.IsLocked());
+            Assert.NotNull(image.GetBitmap(10, 10, 4, 4));
+        }
+    }
 }

@@ -3,11 +3,17 @@
 // (BMP, PNG). Each stage does its own part: the reader decodes the image at full size and at
 // power-of-two reductions, the colour transformer turns a greyscale image into RGB, the
 // multi-resolution filter serves magnifications above 1, and the viewer filter hands on 8-bit RGB.
+// The stand-in's own conventions: the georeference comes from a world file beside the image (same
+// name, extension .sdw: x resolution, y rotation, x rotation, y resolution, upper-left x and y, a
+// line each), and an image is locked while a password file (extension .pwd) lies beside it,
+// unlocking with the password on that file's first line.
 // The stages live on the managed side; callers hold them by native handles.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
+using System.Globalization;
+using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
 
@@ -75,6 +81,43 @@ public static unsafe class NativeSdk
     public static LTIColorSpace GetColorSpace(LizardTech.LTIImage* image)
     {
         return StageOf(image).ColorSpace;
+    }
+
+    /// <summary>
+    /// How many times the image can be halved.
+    /// </summary>
+    public static int GetNumLevels(LizardTech.LTIImage* image)
+    {
+        return StageOf(image).Reader.Levels;
+    }
+
+    /// <summary>
+    /// Fills coord with the six values of the image's world file; false when it has none.
+    /// </summary>
+    public static bool GetGeoCoord(LizardTech.LTIImage* image, double* coord)
+    {
+        double[] geoCoord = StageOf(image).Reader.GeoCoord;
+        if (geoCoord == null)
+        {
+            return false;
+        }
+        Marshal.Copy(geoCoord, 0, (IntPtr)coord, 6);
+        return true;
+    }
+
+    public static bool IsLocked(LizardTech.LTIImage* image)
+    {
+        return StageOf(image).Reader.Locked;
+    }
+
+    /// <summary>
+    /// Unlocks the image with the password's ANSI chars; returns whether it is unlocked.
+    /// </summary>
+    public static bool SetPassword(LizardTech.LTIImage* image, sbyte* password)
+    {
+        LizardTech.ImageReader reader = StageOf(image).Reader;
+        reader.Locked = reader.Locked && new string(password) != reader.Password;
+        return !reader.Locked;
     }
 
     public static LizardTech.LTIColorTransformer* CreateColorTransformer()
@@ -147,6 +190,8 @@ namespace LizardTech
         public IntPtr Handle;
         public Stage Input;
 
+        public virtual ImageReader Reader { get { return Input.Reader; } }
+
         public virtual LTIColorSpace ColorSpace { get { return Input.ColorSpace; } }
 
         public virtual int Bands { get { return Input.Bands; } }
@@ -165,9 +210,23 @@ namespace LizardTech
     {
         private readonly int width, height, bands;
         private readonly byte[] pixels;
+        public readonly int Levels;
+        public readonly double[] GeoCoord;
+        public readonly string Password;
+        public bool Locked;
 
         public ImageReader(string fileName)
         {
+            string worldFile = Path.ChangeExtension(fileName, ".sdw"), passwordFile = Path.ChangeExtension(fileName, ".pwd");
+            if (File.Exists(worldFile))
+            {
+                GeoCoord = File.ReadAllLines(worldFile).Take(6).Select(line => double.Parse(line, CultureInfo.InvariantCulture)).ToArray();
+            }
+            Locked = File.Exists(passwordFile);
+            if (Locked)
+            {
+                Password = File.ReadLines(passwordFile).FirstOrDefault();
+            }
             using (Bitmap bitmap = new Bitmap(fileName))
             {
                 width = bitmap.Width;
@@ -191,19 +250,26 @@ namespace LizardTech
                 }
                 bitmap.UnlockBits(data);
             }
+            for (int size = Math.Min(width, height); size > 1; size /= 2)
+            {
+                Levels++;
+            }
         }
+
+        public override ImageReader Reader { get { return this; } }
 
         public override LTIColorSpace ColorSpace { get { return bands == 1 ? LTIColorSpace.Grayscale : LTIColorSpace.RGB; } }
 
         public override int Bands { get { return bands; } }
 
         /// <summary>
-        /// Reads at full size or at a power-of-two reduction, each pixel then the mean of its block.
+        /// Reads at full size or at a power-of-two reduction, each pixel then the mean of its block;
+        /// nothing while the image is locked.
         /// </summary>
         public override byte[] Read(int x, int y, int regionWidth, int regionHeight, double magnification)
         {
             int factor = (int)Math.Round(1 / magnification);
-            if (magnification > 1 || (factor & (factor - 1)) != 0 || x < 0 || y < 0 || x + regionWidth > width || y + regionHeight > height)
+            if (Locked || magnification > 1 || (factor & (factor - 1)) != 0 || x < 0 || y < 0 || x + regionWidth > width || y + regionHeight > height)
             {
                 return null;
             }
