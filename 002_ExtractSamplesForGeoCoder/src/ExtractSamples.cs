@@ -54,6 +54,11 @@ namespace ExtractSamplesForGeoCoder
             }
             catch (Exception e)
             {
+                throw new InstallException(string.Format("Extracting {0} failed.", zipFile), e);
+            }
+            finally
+            {
+                process.Dispose();
             }
         }
 

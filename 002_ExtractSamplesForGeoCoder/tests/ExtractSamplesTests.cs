@@ -1,4 +1,5 @@
 using System.Collections;
+using System.Configuration.Install;
 using System.IO;
 using System.IO.Compression;
 using ExtractSamplesForGeoCoder;
@@ -31,5 +32,14 @@ public class ExtractSamplesTests
         Assert.False(Directory.Exists(Path.Combine(samples, archives[0])));
         for (int i = 1; i < archives.Length; i++)
             Assert.Equal(archives[i], File.ReadAllText(Path.Combine(samples, archives[i], "sub", "sample.txt")));
+    }
+
+    [Fact]
+    public void InstallFailsWhenTheExtractorIsMissing()
+    {
+        string root = Directory.GetParent(Path.GetDirectoryName(typeof(ExtractSamples).Assembly.Location)).Parent.FullName;
+        File.Delete(Path.Combine(root, "Miscellaneous", "InstallationFiles", "7z.exe"));
+
+        Assert.Throws<InstallException>(() => new ExtractSamples().Install(new Hashtable()));
     }
 }
