@@ -1,8 +1,6 @@
 using System;
 using System.Drawing;
 using System.Drawing.Imaging;
-using Microsoft.VisualC;
-using MapSuiteMrSids;
 
 namespace MapSuiteMrSids
 {
@@ -11,7 +9,7 @@ namespace MapSuiteMrSids
 		/// Colour space the viewer filter is fed; an image in any other space gets a converting
 		/// stage first.
 		/// </summary>
-		private const LTIColorSpace ViewerColorSpace = (LTIColorSpace)769;
+		private const LTIColorSpace ViewerColorSpace = LTIColorSpace.RGB;
 
 		private unsafe LizardTech.LTIImageStage* m_SidFile;
 
@@ -123,62 +121,58 @@ namespace MapSuiteMrSids
 		}
 
 		public Bitmap GetScaledBitmap(int cx, int cy, int width, int height, int destWidth, int destHeight) {
-			int width2;
-			int height2;
+			int largerWidth;
+			int largerHeight;
 			Bitmap value;
 
 			// Any zero size returns null; this also keeps the ratios below finite.
 			if (width != 0 && height != 0 && destWidth != 0 && destHeight != 0) {
 				if (width >= destWidth) {
-					width2 = width;
+					largerWidth = width;
 				} else {
-					width2 = destWidth;
+					largerWidth = destWidth;
 				}
 
 				if (height >= destHeight) {
-					height2 = height;
+					largerHeight = height;
 				} else {
-					height2 = destHeight;
+					largerHeight = destHeight;
 				}
 
-				int num;
-				int num2;
+				int referenceWidth;
+				int referenceHeight;
 				// Caps the reference size at 500 per side. Width 2000 with destWidth 300 gives
 				// 500/2000 = 0.25, which is level -2.
-				if (width2 >= 500) {
-					num = 500;
+				if (largerWidth >= 500) {
+					referenceWidth = 500;
 				} else {
-					num = width2;
+					referenceWidth = largerWidth;
 				}
-				Size destSize;
-				int num3;
-				if (height2 >= 500) {
-					num2 = 500;
+				int level;
+				if (largerHeight >= 500) {
+					referenceHeight = 500;
 				} else {
-					num2 = height2;
+					referenceHeight = largerHeight;
 				}
 
-				double width3 = width;
-				double num4 = (double)num / width3;
-				double height3 = height;
-				double num5 = (double)num2 / height3;
-				double num6;
-				if (num4 > num5) {
-					num6 = num4;
+				double xScale = (double)referenceWidth / width;
+				double yScale = (double)referenceHeight / height;
+				double scale;
+				if (xScale > yScale) {
+					scale = xScale;
 				} else {
-					num6 = num5;
+					scale = yScale;
 				}
-				num3 = GetLevel(num6);
+				level = GetLevel(scale);
 				// The upscaling path is used only when both target sides exceed twice the source.
-				if (destWidth * 0.5 > width3 && destHeight * 0.5 > height3) {
-					value = GetScaledUpBitmap(cx, cy, width, height, destWidth, destHeight, num3);
+				if (destWidth * 0.5 > width && destHeight * 0.5 > height) {
+					value = GetScaledUpBitmap(cx, cy, width, height, destWidth, destHeight, level);
 				} else {
-					value = GetBitmap(cx, cy, width, height, num3);
+					value = GetBitmap(cx, cy, width, height, level);
 					if (value != null) {
-						destSize = new Size(destWidth, destHeight);
-						Bitmap value2 = new Bitmap(value, destSize);
-						((IDisposable)value).Dispose();
-						return value2;
+						Bitmap scaled = new Bitmap(value, new Size(destWidth, destHeight));
+						value.Dispose();
+						return scaled;
 					}
 				}
 				return value;
@@ -253,34 +247,31 @@ namespace MapSuiteMrSids
 		/// reads pass through the whole chain.
 		/// </summary>
 		private unsafe void PrepareSidObject() {
-			LizardTech.LTIViewerImageFilter* ptr2;
-			LizardTech.LTIMultiResFilter* ptr3;
+			LizardTech.LTIViewerImageFilter* viewerFilter;
+			LizardTech.LTIMultiResFilter* multiResFilter;
 
 			if (NativeSdk.GetColorSpace((LizardTech.LTIImage*)this.m_SidFile) != ViewerColorSpace) {
-				LizardTech.LTIColorTransformer* ptr = NativeSdk.CreateColorTransformer();
-				NativeSdk.SetColorTransformerInput(ptr, this.m_SidFile, ViewerColorSpace, 3);
-				this.m_SidFile = (LizardTech.LTIImageStage*)ptr;
+				LizardTech.LTIColorTransformer* colorTransformer = NativeSdk.CreateColorTransformer();
+				NativeSdk.SetColorTransformerInput(colorTransformer, this.m_SidFile, ViewerColorSpace, 3);
+				this.m_SidFile = (LizardTech.LTIImageStage*)colorTransformer;
 			}
-			ptr3 = NativeSdk.CreateMultiResFilter();
-			NativeSdk.SetMultiResFilterInput(ptr3, this.m_SidFile);
-			this.m_SidFile = (LizardTech.LTIImageStage*)ptr3;
-			ptr2 = NativeSdk.CreateViewerImageFilter();
-			NativeSdk.SetViewerImageFilterInput(ptr2, this.m_SidFile, true, true);
-			this.m_SidFile = (LizardTech.LTIImageStage*)ptr2;
+			multiResFilter = NativeSdk.CreateMultiResFilter();
+			NativeSdk.SetMultiResFilterInput(multiResFilter, this.m_SidFile);
+			this.m_SidFile = (LizardTech.LTIImageStage*)multiResFilter;
+			viewerFilter = NativeSdk.CreateViewerImageFilter();
+			NativeSdk.SetViewerImageFilterInput(viewerFilter, this.m_SidFile, true, true);
+			this.m_SidFile = (LizardTech.LTIImageStage*)viewerFilter;
 		}
 
 		private double GetScale(int level) {
-			return Math.Pow(2.0, (double)level);
+			return Math.Pow(2.0, level);
 		}
 
 		/// <summary>
 		/// Picks the nearest power of two: 0.3 gives log2 of -1.74, which rounds to -2.
 		/// </summary>
 		private int GetLevel(double scale) {
-			double num = Math.Log10(scale);
-			double d = Math.Log10(2.0);
-			int result = (int)Math.Round(num / d);
-			return result;
+			return (int)Math.Round(Math.Log10(scale) / Math.Log10(2.0));
 		}
 
 		/// <summary>
@@ -289,19 +280,18 @@ namespace MapSuiteMrSids
 		/// </summary>
 		private float GetWeight(float value, int drawingQuality) {
 			if (drawingQuality == 1) {
-				if (Math.Abs((double)value) <= 0.5) {
+				if (Math.Abs(value) <= 0.5) {
 					return 1f;
 				} else {
 					return 0f;
 				}
 			} else if (drawingQuality == 2) {
-				float num4 = (float)Math.Abs((double)value);
-				if (num4 < 1f) {
-					double num2 = (double)num4;
-					return (float)((((double)num4 * 3.0 - 6.0) * (num2 * num2) + 4.0) / 6.0);
-				} else if (num4 < 2f) {
-					double num3 = 2.0 - (double)num4;
-					return (float)(num3 * num3 * num3 / 6.0);
+				double distance = Math.Abs(value);
+				if (distance < 1.0) {
+					return (float)(((distance * 3.0 - 6.0) * (distance * distance) + 4.0) / 6.0);
+				} else if (distance < 2.0) {
+					double distanceToTwo = 2.0 - distance;
+					return (float)(distanceToTwo * distanceToTwo * distanceToTwo / 6.0);
 				} else return 0f;
 			}
 
