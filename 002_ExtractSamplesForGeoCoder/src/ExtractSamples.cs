@@ -64,12 +64,11 @@ namespace ExtractSamplesForGeoCoder
 
         string GetBasePath()
         {
-            string basePath = System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + @"\";
+            string assemblyFolder = System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + @"\";
             // Yields the folder two levels above the one holding this assembly, with no trailing
             // separator; for an assembly in C:\A\B\C this gives C:\A. Callers therefore prefix
             // "\".
-            string parentPath = new DirectoryInfo(basePath).Parent.Parent.FullName;
-            return parentPath;
+            return new DirectoryInfo(assemblyFolder).Parent.Parent.FullName;
         }
 
 
